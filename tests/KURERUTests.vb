@@ -137,7 +137,8 @@ Public Class KURERUTests
 
     <Fact> Public Sub PreviewPaneShowsThePlaceholderDarkenedByTheStoredDarkness()
         SetOptions(5, False, False)
-        Start(Path.Combine(Root, "stubs", "bin", "preview-pane"), "mono", Exe)
+        Xdo("mousemove 500 400")
+        Dim pane As Process = Start(Path.Combine(Root, "stubs", "bin", "preview-pane"), "mono", Exe)
         ' PreviewXPBlue is (58, 110, 165); Darkness 5 lays black over it at alpha 128.
         Dim expected() As Integer = {58 * 127 \ 255, 110 * 127 \ 255, 165 * 127 \ 255}
         ' The pane is 152x112 at (100, 100).
@@ -147,6 +148,9 @@ Public Class KURERUTests
                                     Return Math.Abs(c.R - expected(0)) <= 3 AndAlso Math.Abs(c.G - expected(1)) <= 3 AndAlso Math.Abs(c.B - expected(2)) <= 3
                                 End Function), "pixel " & p.ToString())
         Next
+        ' The pointer moving over the pane and clicking it leaves the preview running.
+        Xdo("mousemove 120 120 mousemove 200 180 click 1")
+        Assert.False(pane.WaitForExit(1500))
     End Sub
 
 End Class

@@ -38,7 +38,7 @@ Partial Public Class ScreenSaverForm
             Dim bm As Bitmap = ScreenCapture.GetPicture()
             Me.BackgroundImage = bm
         End If
-        Me.AddMouseEventHandler(picView)
+        If Not preview Then Me.AddMouseEventHandler(picView)
         setDarkness()
     End Sub
     Private sngSmoothLevel As Single = 1.0F

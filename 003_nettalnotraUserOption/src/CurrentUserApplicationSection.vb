@@ -19,6 +19,6 @@ Public Class CurrentUserApplicationSection
     Protected Overrides Sub refreshRegistryKey()
         ' CreateSubKey opens each level and creates any missing one, giving
         ' HKEY_CURRENT_USER\Software\company\product\section for the current user.
-        myRegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software").CreateSubKey(strCompany).CreateSubKey(strProduct).CreateSubKey(strSection)
+        myRegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\" & strCompany & "\" & strProduct & "\" & strSection)
     End Sub
 End Class

@@ -19,6 +19,6 @@ Public Class LocalMachineApplicationSection
     Protected Overrides Sub refreshRegistryKey()
         ' This is the same path under HKEY_LOCAL_MACHINE, shared by every user. Creating or
         ' writing it needs write access to the machine-wide hive.
-        myRegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software").CreateSubKey(strCompany).CreateSubKey(strProduct).CreateSubKey(strSection)
+        myRegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\" & strCompany & "\" & strProduct & "\" & strSection)
     End Sub
 End Class

@@ -47,6 +47,7 @@ Public MustInherit Class RegistryApplicationSectionBase
         End Get
         Set(ByVal Value As String)
             strCompany = Value
+            myRegistryKey.Close()
             ' Changing company, product or section reopens the key. Later reads and writes go to
             ' the new path at once, and entries under the old path stay where they are.
             Me.refreshRegistryKey()
@@ -65,6 +66,7 @@ Public MustInherit Class RegistryApplicationSectionBase
         End Get
         Set(ByVal Value As String)
             strProduct = Value
+            myRegistryKey.Close()
             Me.refreshRegistryKey()
         End Set
     End Property
@@ -94,6 +96,7 @@ Public MustInherit Class RegistryApplicationSectionBase
         End Get
         Set(ByVal Value As String)
             strSection = Value
+            myRegistryKey.Close()
             Me.refreshRegistryKey()
         End Set
     End Property
