@@ -9,7 +9,7 @@ Public Class KURERUTests
     Implements IDisposable
 
     Private Shared ReadOnly Root As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", ".."))
-    Private Shared ReadOnly Exe As String = """" & Path.Combine(Root, "002_nettalnotraScreenSaverKURERU", "src", "bin", "Debug", "net48", "nettalnotraScreenSaverKURERU.exe") & """"
+    Private Shared ReadOnly Exe As String = """" & Path.Combine(Root, "nettalnotraScreenSaverKURERU", "src", "bin", "Debug", "net48", "nettalnotraScreenSaverKURERU.exe") & """"
     Private Const OptionKey As String = "Software\talnotra\ScreenSaverKURERU\Option"
 
     Private light As Form

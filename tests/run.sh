@@ -11,7 +11,7 @@ if ! dpkg -s $packages >/dev/null 2>&1; then
 fi
 
 dotnet build -nologo -v q
-gcc -shared -fPIC -o 002_nettalnotraScreenSaverKURERU/src/bin/Debug/net48/libuser32.so stubs/user32.c -lX11
+gcc -shared -fPIC -o nettalnotraScreenSaverKURERU/src/bin/Debug/net48/libuser32.so stubs/user32.c -lX11
 mkdir -p stubs/bin
 gcc -o stubs/bin/preview-pane stubs/preview-pane.c -lX11
 
