@@ -24,7 +24,7 @@ Public Class ScreenSaverFormBase
     Protected blnByScreenProperties As Boolean = False
 
     ' APIのデクレアステートメント
-    Public Declare Function GetWindowRect Lib "user32" Alias "GetWindowRect" (ByVal hwnd As IntPtr, ByRef ByreflpRect As RECT) As Int32
+    Public Declare Function GetWindowRect Lib "user32" Alias "GetWindowRect" (ByVal hwnd As IntPtr, ByRef lpRect As RECT) As Int32
     Public Declare Function GetWindowLong Lib "user32" Alias "GetWindowLongA" (ByVal hwnd As IntPtr, ByVal nIndex As Int32) As Int32
     Public Declare Function SetWindowLong Lib "user32" Alias "SetWindowLongA" (ByVal hwnd As IntPtr, ByVal nIndex As Int32, ByVal dwNewLong As Int32) As Int32
     Public Declare Function SetParent Lib "user32" Alias "SetParent" (ByVal hWndChild As IntPtr, ByVal hWndNewParent As IntPtr) As Int32
@@ -48,7 +48,7 @@ Public Class ScreenSaverFormBase
 #Region "初期化／起動"
     Public Overridable Sub Start()
         Me.Hide()
-        checkCommadOption()
+        checkCommandOption()
         If blnOption Then
             ' Opacity 0 keeps this form invisible while the settings dialog is shown.
             Me.Opacity = 0
@@ -127,7 +127,7 @@ Public Class ScreenSaverFormBase
 
     Protected Sub SetPreviewBoundsAndParent(ByRef intptrPreview As IntPtr)
         Dim previewRect As New RECT
-        Dim x As Int32
+        Dim intStyle As Int32
 
         GetWindowRect(intptrPreview, previewRect)
         ' The pane size comes from its screen rectangle. For example, Left 10 and Right 162 give a
@@ -137,8 +137,8 @@ Public Class ScreenSaverFormBase
 
         ' WS_CHILD is added before SetParent so the form is embedded in the pane as a child.
         ' Location (0, 0) is then relative to the pane.
-        x = GetWindowLong(Me.Handle, GWL_STYLE)
-        SetWindowLong(Me.Handle, GWL_STYLE, x Or WS_CHILD)
+        intStyle = GetWindowLong(Me.Handle, GWL_STYLE)
+        SetWindowLong(Me.Handle, GWL_STYLE, intStyle Or WS_CHILD)
 
         SetParent(Me.Handle, intptrPreview)
     End Sub
@@ -187,7 +187,7 @@ Public Class ScreenSaverFormBase
         Me.Close()
     End Sub
 
-    Public Sub checkCommadOption()
+    Public Sub checkCommandOption()
         Dim scr As Boolean = False
         Dim bln_ptr As Boolean = False
         For Each strCmd As String In System.Environment.GetCommandLineArgs()
