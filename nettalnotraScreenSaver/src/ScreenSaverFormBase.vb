@@ -95,11 +95,9 @@ Public Class ScreenSaverFormBase
 #End Region
 
     Protected Sub SetCursorUnvisible()
-        Dim unvisiblecursor As System.Windows.Forms.Cursor
         Dim myAsm As System.Reflection.Assembly
         myAsm = System.Reflection.Assembly.Load("ScreenSaverBase")
-        unvisiblecursor = New System.Windows.Forms.Cursor(myAsm.GetManifestResourceStream("net.talnotra.ScreenSaver.unvisible.cur"))
-        Me.Cursor = unvisiblecursor
+        Me.Cursor = New System.Windows.Forms.Cursor(myAsm.GetManifestResourceStream("net.talnotra.ScreenSaver.unvisible.cur"))
     End Sub
 
     Protected Overridable Sub SetStyleProperties()
@@ -237,8 +235,7 @@ Public Class ScreenSaverFormBase
         Dim myAsm As System.Reflection.Assembly
         myAsm = System.Reflection.Assembly.Load("ScreenSaverBase")
 
-        Dim bmp As New Bitmap(myAsm.GetManifestResourceStream("net.talnotra.ScreenSaver.PreviewXPBlue.png"))
-        Return bmp
+        Return New Bitmap(myAsm.GetManifestResourceStream("net.talnotra.ScreenSaver.PreviewXPBlue.png"))
     End Function
 
     Private Sub ScreenSaverFormBase_Load(ByVal sender As Object, _

@@ -35,8 +35,7 @@ Partial Public Class ScreenSaverForm
         If blnPreview Then
             Me.BackgroundImage = getPreviewBackscreen()
         Else
-            Dim bm As Bitmap = ScreenCapture.GetPicture()
-            Me.BackgroundImage = bm
+            Me.BackgroundImage = ScreenCapture.GetPicture()
         End If
         If Not preview Then Me.AddMouseEventHandler(picView)
         setDarkness()

@@ -71,8 +71,6 @@ Public Class BooleanOption
     ''' </summary>
     ''' <remarks></remarks>
     Public Overrides Sub SaveSetting()
-        Dim errorSection As IApplicationSection
-        errorSection = Me.myAppSection
         Try
             If Me.blnWriteInValueChangedOnly = False OrElse Me.blnValueChanged = True Then
                 'メインの動作はここ
@@ -84,7 +82,6 @@ Public Class BooleanOption
         Catch ex As Exception
             Debug.WriteLine(ex.ToString)
         End Try
-        errorSection = Nothing
     End Sub
 
     ''' <summary>

@@ -283,8 +283,7 @@ Public Class IntegerOption
     ''' <returns></returns>
     ''' <remarks></remarks>
     Protected Function checkMiniValueIsSafe(ByVal value As Integer) As Boolean
-        Dim isCheck As Boolean = True
-        If Me.blnCheckMini = isCheck AndAlso value < intMini Then
+        If Me.blnCheckMini AndAlso value < intMini Then
             'strictがTrueでminiをチェックするように設定してあるときmini未満の値なら(NG)
             Return False
         End If
@@ -298,8 +297,7 @@ Public Class IntegerOption
     ''' <returns></returns>
     ''' <remarks></remarks>
     Protected Function checkMaxValueIsSafe(ByVal value As Integer) As Boolean
-        Dim isCheck As Boolean = True
-        If Me.blnCheckMax = isCheck AndAlso intMax < value Then
+        If Me.blnCheckMax AndAlso intMax < value Then
             'strictがTrueでmaxをチェックするように設定してあるときmaxを超える場合
             Return False
         End If

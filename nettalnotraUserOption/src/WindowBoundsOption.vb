@@ -262,8 +262,6 @@ Public Class WindowBoundsOption
     ''' </summary>
     ''' <remarks></remarks>
     Public Overrides Sub SaveSetting()
-        Dim errorSection As IApplicationSection
-        errorSection = Me.myAppSection
         Try
             ' All four entries are written when the write is forced or the value has changed.
             ' Otherwise nothing is written, but the flag is still cleared.
@@ -287,7 +285,6 @@ Public Class WindowBoundsOption
             ' save writes all four again.
             Debug.WriteLine(ex.ToString)
         End Try
-        errorSection = Nothing
     End Sub
 
     ''' <summary>
@@ -397,16 +394,13 @@ Public Class WindowBoundsOption
         rect.Size = Me.sizeDefault
         If blnDefaultCenter = True Then
             'デフォルト値がセンターの場合であった場合センターに表示
-            Dim scr As Screen = System.Windows.Forms.Screen.PrimaryScreen
-            Dim scrBounds As Rectangle = scr.Bounds
-            Dim scrWidth As Integer = scrBounds.Width
-            Dim scrHeight As Integer = scrBounds.Height
+            Dim scrBounds As Rectangle = Screen.PrimaryScreen.Bounds
             ' The default is centered using only the screen's width and height. A 1920x1080 screen
             ' and an 800x600 default give (560, 240). A default larger than the screen gives
             ' negative coordinates.
             Dim centerPoint As Point = New Point( _
-                    CInt((scrWidth - Me.sizeDefault.Width) / 2), _
-                    CInt((scrHeight - Me.sizeDefault.Height) / 2))
+                    CInt((scrBounds.Width - Me.sizeDefault.Width) / 2), _
+                    CInt((scrBounds.Height - Me.sizeDefault.Height) / 2))
             rect.Location = centerPoint
         Else
             'デフォルト値がセンターでない場合はとる
@@ -472,8 +466,7 @@ Public Class WindowBoundsOption
         Get
             ' This returns the stored location even while centering is on, so it can differ from
             ' what getDefaultBounds produces.
-            Dim rc As Rectangle = New Rectangle(pointDefaultLocation, sizeDefault)
-            Return rc
+            Return New Rectangle(pointDefaultLocation, sizeDefault)
         End Get
         Set(ByVal Value As Rectangle)
             Me.pointDefaultLocation = Value.Location
