@@ -7,7 +7,7 @@ Partial Public Class ScreenSaverForm
     Public Sub New()
         MyBase.New()
 
-        '    'この呼び出しは Windows フォーム デザイナで必要です。
+        'この呼び出しは Windows フォーム デザイナで必要です。
         InitializeComponent()
 
     End Sub

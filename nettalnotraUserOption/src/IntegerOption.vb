@@ -33,9 +33,9 @@ Public Class IntegerOption
     ''' <summary>
     ''' コンストラクタ：デフォルト値を指定するIntegerOptionオブジェクトを生成
     ''' </summary>
-    ''' <param name="appsec">書き込み先のApplicationSection
-    ''' <param name="key">項目名
-    ''' <param name="defaultValue">デフォルト値
+    ''' <param name="appsec">書き込み先のApplicationSection</param>
+    ''' <param name="key">項目名</param>
+    ''' <param name="defaultValue">デフォルト値</param>
     ''' <param name="WriteInValueChangedOnly">値が変わっていた場合のみ書き込みをする場合はTrue</param>
     ''' <remarks></remarks>
     Public Sub New(ByRef appsec As IApplicationSection, ByVal key As String, Optional ByVal defaultValue As Integer = 0, Optional ByVal WriteInValueChangedOnly As Boolean = True)
@@ -51,21 +51,21 @@ Public Class IntegerOption
     ''' <summary>
     ''' コンストラクタ：最大値、最小値いずれかのチェックと、デフォルト値を指定するオプションオブジェクトを生成 
     ''' </summary>
-    ''' <param name="appsec">書き込み先のApplicationSection
-    ''' <param name="key">項目名
-    ''' <param name="MiniOrMax">最大/最小値
-    ''' <param name="limit">最大値をチェックする場合はLMIT.MAXを、最小値の場合はLMIT.MINIを指定
-    ''' <param name="defaultValue">デフォルト値
+    ''' <param name="appsec">書き込み先のApplicationSection</param>
+    ''' <param name="key">項目名</param>
+    ''' <param name="MiniOrMax">最大/最小値</param>
+    ''' <param name="limit">最大値をチェックする場合はLIMITWAY.MAXを、最小値の場合はLIMITWAY.MINIを指定</param>
+    ''' <param name="defaultValue">デフォルト値</param>
     ''' <remarks></remarks>
-    Public Sub New(ByRef appsec As IApplicationSection, ByVal key As String, ByVal MiniOrMax As Integer, ByVal limit As LIMITWAY, Optional ByVal defaultValue As Integer = Nothing, Optional ByVal WriteInValueChangedOnly As Boolean = True)
+    Public Sub New(ByRef appsec As IApplicationSection, ByVal key As String, ByVal MiniOrMax As Integer, ByVal limit As LIMITWAY, Optional ByVal defaultValue As Integer = 0, Optional ByVal WriteInValueChangedOnly As Boolean = True)
         MyBase.New(appsec, key)
         Me.WriteInValueChangedOnly = WriteInValueChangedOnly
         ' A LIMITWAY value other than MINI or MAX sets no limit.
         Select Case limit
-            Case Is = IntegerOption.LIMITWAY.MINI
+            Case LIMITWAY.MINI
                 'Mini
                 Me.MiniValue = MiniOrMax
-            Case Is = IntegerOption.LIMITWAY.MAX
+            Case LIMITWAY.MAX
                 'MAX
                 Me.MaxValue = MiniOrMax
         End Select
@@ -78,12 +78,11 @@ Public Class IntegerOption
     ''' <summary>
     ''' コンストラクタ：最大値、最小値両方をチェックし、デフォルト値を指定するオプションを生成
     ''' </summary>
-    ''' <param name="key">項目名
-    ''' <param name="appsec">書き込み先のApplicationSection
-    ''' <param name="key">項目名
-    ''' <param name="mini">最小値
-    ''' <param name="max">最大値
-    ''' <param name="defaultValue">デフォルト値
+    ''' <param name="appsec">書き込み先のApplicationSection</param>
+    ''' <param name="key">項目名</param>
+    ''' <param name="mini">最小値</param>
+    ''' <param name="max">最大値</param>
+    ''' <param name="defaultValue">デフォルト値</param>
     ''' <param name="WriteInValueChangedOnly">値が変わっていた場合のみ書き込みをする場合はTrue</param>
     ''' <remarks></remarks>
     Public Sub New(ByRef appsec As IApplicationSection, ByVal key As String, ByVal mini As Integer, ByVal max As Integer, Optional ByVal defaultValue As Integer = 0, Optional ByVal WriteInValueChangedOnly As Boolean = True)
