@@ -46,7 +46,7 @@ Partial Public Class ScreenSaverForm
     Private Sub setDarkness()
         ' Darkness 0..10 maps to alpha. For example, 6 at half fade gives 255 * 6 / 10 * 0.5 =
         ' 76.5, which CInt rounds to 76.
-        Dim intDarkness As Integer = CInt(255 * OptionModule.optDarkness.Value / 10.0 * sngSmoothLevel)
+        Dim intDarkness As Integer = CInt(255 * OptionModule.optDarkness.Value / OptionModule.optDarkness.MaxValue * sngSmoothLevel)
         ' The clamp is needed because the last fade step sets the factor to 1.05, so darkness 10
         ' gives 267. FromArgb rejects alpha above 255.
         If intDarkness < 0 Then
